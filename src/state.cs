@@ -1,0 +1,14 @@
+namespace RAID
+{
+    /// <summary>
+    /// The screens; FadeScreen runs an init for Title, Play and MIROVIA.
+    /// </summary>
+    enum state
+    {
+        Load,
+        Title,
+        Play,
+        MIROVIA,
+        Splash
+    }
+}
