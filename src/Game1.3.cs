@@ -176,7 +176,7 @@ namespace RAID
             // Each Flash tile fades from transparent to full white as Counter rises toward
             // Counter_Max. These tiles are drawn after the roofs so they show on top of them.
             foreach (var c in Flash)
-                spriteBatch.Draw(image_tile, c.Position, Color.Lerp(Color.TransparentWhite, Color.White, c.Counter / c.Counter_Max));
+                spriteBatch.Draw(image_tile, c.Position, Color.Lerp(Color.Transparent, Color.White, c.Counter / c.Counter_Max));
 
             //Tutorial Button
             if (Place_Sniper == true)
@@ -357,7 +357,7 @@ namespace RAID
 
                         // The press flash fades out as Flash drops toward zero.
                         if (Button.Flash > 0)
-                            spriteBatch.Draw(image_button_flash, Button.Position + MyMath.GetVector(MyMath.GetAngle(MyMath.PointTo(Button.Position, Person[0].Position)) + MathHelper.ToRadians(Person[Button.Person].Button_Angle)) * Person[Button.Person].Button_Distance, null, Color.Lerp(Color.TransparentWhite, Color.White, Button.Flash / Button.Flash_Max), 0.0F, new Vector2(image_button_flash.Width / 2, image_button_flash.Height / 2), 1.0F, SpriteEffects.None, 0.0F);
+                            spriteBatch.Draw(image_button_flash, Button.Position + MyMath.GetVector(MyMath.GetAngle(MyMath.PointTo(Button.Position, Person[0].Position)) + MathHelper.ToRadians(Person[Button.Person].Button_Angle)) * Person[Button.Person].Button_Distance, null, Color.Lerp(Color.Transparent, Color.White, Button.Flash / Button.Flash_Max), 0.0F, new Vector2(image_button_flash.Width / 2, image_button_flash.Height / 2), 1.0F, SpriteEffects.None, 0.0F);
 
                         // Inside this branch Target already equals Button.Person, so the tick is
                         // always drawn together with the button.

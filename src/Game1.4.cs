@@ -658,7 +658,7 @@ namespace RAID
                             spriteBatch.Draw(image_hostile[Person[i].Number, 0], Person[i].Position + Center, null, Color.White, MyMath.GetAngle(MyMath.PointTo(Person[i].Position + Center, Person[0].Position)), new Vector2(image_hostile[Person[i].Number, 0].Width / 2, image_hostile[Person[i].Number, 0].Height / 2), 1, SpriteEffects.None, 0);
 
                         if (Person[i].Flash > 0)
-                            spriteBatch.Draw(image_flash, Person[i].Position + Center + MyMath.PointTo(Person[i].Position + Center, Person[0].Position) * Person[i].Flash_Distance, null, new Color(255, 255, 255, (byte)MathHelper.Lerp(0, 255, Person[i].Flash / Person[i].Flash_Max)), Person[i].Flash_Rotation, new Vector2(image_flash.Width / 2, image_flash.Height / 2), 1, SpriteEffects.None, 0);
+                            spriteBatch.Draw(image_flash, Person[i].Position + Center + MyMath.PointTo(Person[i].Position + Center, Person[0].Position) * Person[i].Flash_Distance, null, new Color((byte)255, (byte)255, (byte)255, (byte)MathHelper.Lerp(0, 255, Person[i].Flash / Person[i].Flash_Max)), Person[i].Flash_Rotation, new Vector2(image_flash.Width / 2, image_flash.Height / 2), 1, SpriteEffects.None, 0);
                         
                     }
                     else if (Person[i].Type == person_type.Innocent && Roof[(int)Person[i].Grid.X, (int)Person[i].Grid.Y] == Color.White && i != Target)

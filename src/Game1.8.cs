@@ -29,7 +29,7 @@ namespace RAID
 
                 //Draw door
                 if (Door_Broke.Active == true)
-                    spriteBatch.Draw(image_door, Door_Broke.Position, null, new Color(255, 255, 255, (byte)MathHelper.Lerp(0f, 255f, Door_Broke.Time / Door_Broke.Time_Max)), MathHelper.ToRadians(Door_Broke.Rotation), new Vector2(image_door.Width / 2, image_door.Height / 2), 1f, SpriteEffects.None, 0f);
+                    spriteBatch.Draw(image_door, Door_Broke.Position, null, new Color((byte)255, (byte)255, (byte)255, (byte)MathHelper.Lerp(0f, 255f, Door_Broke.Time / Door_Broke.Time_Max)), MathHelper.ToRadians(Door_Broke.Rotation), new Vector2(image_door.Width / 2, image_door.Height / 2), 1f, SpriteEffects.None, 0f);
 
                 //Sniper Rifle
                 if (Lose == false && Sniper_Active == true && Show_Rules == false)
@@ -68,12 +68,12 @@ namespace RAID
                 Drug_Draw();
 
                 if (Bullet_Counter > 0f)
-                    spriteBatch.Draw(image_bullet, Bullet_Position, null, new Color(255, 255, 255, (byte)MathHelper.Lerp(0f, 255f, Bullet_Counter / Bullet_Counter_Max)), Bullet_Rotation, new Vector2(image_bullet.Width / 2, 0), 1f, SpriteEffects.None, 0f);
+                    spriteBatch.Draw(image_bullet, Bullet_Position, null, new Color((byte)255, (byte)255, (byte)255, (byte)MathHelper.Lerp(0f, 255f, Bullet_Counter / Bullet_Counter_Max)), Bullet_Rotation, new Vector2(image_bullet.Width / 2, 0), 1f, SpriteEffects.None, 0f);
 
                 // A white flash lasting 10 frames: a value of 10 gives full opacity, 5 gives about
                 // half.
                 if (Screen_Flash > 0)
-                    spriteBatch.Draw(image_box, new Rectangle(0, 0, 1280, 720), new Color(255, 255, 255, (byte)MathHelper.Lerp(0f, 255f, (float)Screen_Flash / 10f)));
+                    spriteBatch.Draw(image_box, new Rectangle(0, 0, 1280, 720), new Color((byte)255, (byte)255, (byte)255, (byte)MathHelper.Lerp(0f, 255f, (float)Screen_Flash / 10f)));
 
                 #region Lose Sequence
                 if (Lose == true)
@@ -81,9 +81,9 @@ namespace RAID
                     // The lose flash lasts 240 frames in total. Above 120 the red overlay fades
                     // in: at 240 alpha is 0, at 180 it is about 127. Below 120 it fades back out.
                     if (Lose_Counter > 120f)
-                        spriteBatch.Draw(image_box, new Rectangle(0, 0, 1280, 720), new Color(255, 0, 0, (byte)MathHelper.Lerp(255f, 0f, ((float)Lose_Counter - 120f) / 120f)));
+                        spriteBatch.Draw(image_box, new Rectangle(0, 0, 1280, 720), new Color((byte)255, (byte)0, (byte)0, (byte)MathHelper.Lerp(255f, 0f, ((float)Lose_Counter - 120f) / 120f)));
                     else
-                        spriteBatch.Draw(image_box, new Rectangle(0, 0, 1280, 720), new Color(255, 0, 0, (byte)MathHelper.Lerp(0f, 255f, (float)Lose_Counter / 120f)));
+                        spriteBatch.Draw(image_box, new Rectangle(0, 0, 1280, 720), new Color((byte)255, (byte)0, (byte)0, (byte)MathHelper.Lerp(0f, 255f, (float)Lose_Counter / 120f)));
                 }
                 #endregion
 
@@ -92,9 +92,9 @@ namespace RAID
                 // level.
                 if (Guide.IsTrialMode == true && Stage == Trial_Level)
                 {
-                    spriteBatch.Draw(image_sdg_bar, new Vector2(640 - image_sdg_bar.Width / 2, 360 - image_sdg_bar.Height / 2), Color.White);
+                    spriteBatch.Draw(image_mirovia_bar, new Vector2(640 - image_mirovia_bar.Width / 2, 360 - image_mirovia_bar.Height / 2), Color.White);
 
-                    spriteBatch.Draw(image_sdg_bar, new Vector2(640 - image_sdg_bar.Width / 2, 360 - image_sdg_bar.Height / 2), Color.White);
+                    spriteBatch.Draw(image_mirovia_bar, new Vector2(640 - image_mirovia_bar.Width / 2, 360 - image_mirovia_bar.Height / 2), Color.White);
                     // The text shows only while Pause_Counter is below 15, which makes it blink.
                     if (Pause_Counter < 15)
                         spriteBatch.DrawString(Font, "CONTINUE?", new Vector2(640 - Font.MeasureString("CONTINUE?").X / 2, 360 - Font.MeasureString("0").Y / 2 + 2), Color.Yellow);
@@ -123,7 +123,7 @@ namespace RAID
 
                     // Unlike the draw above, this uses videoTexture without a null check. Every
                     // row of the pause menu is placed relative to the video's height.
-                    spriteBatch.Draw(image_sdg_bar, new Vector2(640 - image_sdg_bar.Width / 2, 360 + videoTexture.Height / 2 - image_sdg_bar.Height / 2), Color.White);
+                    spriteBatch.Draw(image_mirovia_bar, new Vector2(640 - image_mirovia_bar.Width / 2, 360 + videoTexture.Height / 2 - image_mirovia_bar.Height / 2), Color.White);
                     if (Pause_Counter < 15)
                         spriteBatch.DrawString(Font, "PAUSE", new Vector2(640 - Font.MeasureString("PAUSE").X / 2, 360 + videoTexture.Height / 2 - Font.MeasureString("0").Y / 2 + 2), Color.Yellow);
 
@@ -176,7 +176,7 @@ namespace RAID
             {
                 // The origin is at the bottom centre, so sprays grow out of their base. The scale
                 // goes from 0.5 when new to 1 as the Counter falls to zero.
-                spriteBatch.Draw(image_spray, Spray[a].Position, null, new Color(255, 255, 255, (byte)MathHelper.Lerp(0f, 255f, Spray[a].Counter / Spray[a].Counter_Max)), Spray[a].Angle, new Vector2(image_spray.Width / 2, image_spray.Height), MathHelper.Lerp(1f, 0.5f, Spray[a].Counter / Spray[a].Counter_Max), SpriteEffects.None, 0f);
+                spriteBatch.Draw(image_spray, Spray[a].Position, null, new Color((byte)255, (byte)255, (byte)255, (byte)MathHelper.Lerp(0f, 255f, Spray[a].Counter / Spray[a].Counter_Max)), Spray[a].Angle, new Vector2(image_spray.Width / 2, image_spray.Height), MathHelper.Lerp(1f, 0.5f, Spray[a].Counter / Spray[a].Counter_Max), SpriteEffects.None, 0f);
             }
         }
 
@@ -229,12 +229,12 @@ namespace RAID
             {
                 // The scale runs from 0 at the start position to 1 at End, so Distance must be
                 // nonzero. The alpha fades as Counter runs down to zero.
-                spriteBatch.Draw(image_drug[Drug[a].Type], Drug[a].Start, null, new Color(255, 255, 255, (byte)MathHelper.Lerp(0f, 255f, Drug[a].Counter / Drug[a].Counter_Max)), 0f, new Vector2(image_drug[Drug[a].Type].Width / 2, image_drug[Drug[a].Type].Height), MathHelper.Lerp(1f, 0f, Vector2.Distance(Drug[a].Start, Drug[a].End) / Drug[a].Distance), SpriteEffects.None, 0f);
+                spriteBatch.Draw(image_drug[Drug[a].Type], Drug[a].Start, null, new Color((byte)255, (byte)255, (byte)255, (byte)MathHelper.Lerp(0f, 255f, Drug[a].Counter / Drug[a].Counter_Max)), 0f, new Vector2(image_drug[Drug[a].Type].Width / 2, image_drug[Drug[a].Type].Height), MathHelper.Lerp(1f, 0f, Vector2.Distance(Drug[a].Start, Drug[a].End) / Drug[a].Distance), SpriteEffects.None, 0f);
 
                 // The value label is drawn just above the level grid, with the grid centred
                 // vertically on the 720-pixel screen.
                 if (Drug[a].Is_Moving == false)
-                    spriteBatch.DrawString(Font, "+" + Drug[a].Value, new Vector2(Drug[a].Start.X + 35, 360 - image_levels[Level, 0].Height * Grid_Size / 2 - 4), new Color(255, 255, 0, (byte)MathHelper.Lerp(0f, 255f, Drug[a].Counter / Drug[a].Counter_Max)), 0f, new Vector2(0, 0), 1f, SpriteEffects.None, 0f);
+                    spriteBatch.DrawString(Font, "+" + Drug[a].Value, new Vector2(Drug[a].Start.X + 35, 360 - image_levels[Level, 0].Height * Grid_Size / 2 - 4), new Color((byte)255, (byte)255, (byte)0, (byte)MathHelper.Lerp(0f, 255f, Drug[a].Counter / Drug[a].Counter_Max)), 0f, new Vector2(0, 0), 1f, SpriteEffects.None, 0f);
             }
         }
 
@@ -293,6 +293,24 @@ namespace RAID
                     spriteBatch.Draw(image_control_back, new Vector2(1152 - image_control_back.Width, 648 - image_control_back.Height / 2), null, Color.White, 0f, new Vector2(0, image_control_back.Height / 2), 1f, SpriteEffects.None, 0f);
                     spriteBatch.DrawString(Font, "BACK", new Vector2(1152 - image_control_back.Width - 5 - Font.MeasureString("BACK").X * 0.75f, 648 - image_control_back.Height / 2 + 2), Color.White, 0f, new Vector2(0, Font.MeasureString("0").Y / 2), 0.75f, SpriteEffects.None, 0f);
                 }
+            }
+        }
+
+        /// <summary>
+        /// Fills the score text and the scale of each name once; Init_Title clears Init again.
+        /// </summary>
+        void Highscores_Init()
+        {
+            if (Highscore.Init == false)
+            {
+                for (int a = 0; a < Highscore.Score.Length; a++)
+                {
+                    Highscore.Display[a] = Highscore.Score[a].Score.ToString();
+                    // A name is shrunk so that it ends before the SCORE column at x 385.
+                    Highscore.Scale[a] = Math.Min(0.95f, (385 - 128 - 5) / Font.MeasureString(Highscore.Score[a].Name).X);
+                }
+
+                Highscore.Init = true;
             }
         }
 
