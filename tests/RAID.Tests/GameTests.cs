@@ -249,9 +249,8 @@ namespace RAID.Tests
         [Fact]
         public void Job12_FullGameScoreIsNamedSortedSavedAndReadBack()
         {
-            var trial = typeof(Microsoft.Xna.Framework.GamerServices.Guide).GetProperty("IsTrialMode");
             string saves;
-            trial.SetValue(null, false);
+            Microsoft.Xna.Framework.GamerServices.Guide.IsTrialMode = false;
             try
             {
                 using Play p = new Play();
@@ -270,7 +269,7 @@ namespace RAID.Tests
             }
             finally
             {
-                trial.SetValue(null, true);
+                Microsoft.Xna.Framework.GamerServices.Guide.IsTrialMode = true;
             }
 
             using Play again = new Play(saves);
