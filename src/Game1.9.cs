@@ -236,7 +236,7 @@ namespace RAID
                 {
                     try
                     {
-                        Error.Result = Guide.BeginShowMessageBox(Error.Player, Error.Title, Error.Text, Error.Buttons, 0, MessageBoxIcon.Alert, null, null);
+                        Error.Result = Guide.BeginShowMessageBox(Error.Player, Error.Title, Error.Text, Error.Buttons, 0, Error.Alert, null, null);
                         Error.Requested = false;
                     }
                     catch { }
@@ -391,18 +391,24 @@ namespace RAID
                     {
                         if (storagedevice.IsConnected)
                         {
+                            StorageContainer container = null;
                             try
                             {
-                                StorageContainer container = storagedevice.OpenContainer(File_Name);
+                                container = storagedevice.OpenContainer(File_Name);
                                 string filename = System.IO.Path.Combine(container.Path, File_Name + ".sav");
                                 filestream = System.IO.File.Open(filename, System.IO.FileMode.Create);
                                 System.Xml.Serialization.XmlSerializer serializer = new System.Xml.Serialization.XmlSerializer(typeof(SaveGameData));
                                 Save_Set();
                                 serializer.Serialize(filestream, savegamedata);
-                                filestream.Close();
-                                container.Dispose();
                             }
                             catch { }
+                            finally
+                            {
+                                if (filestream != null)
+                                    filestream.Close();
+                                if (container != null)
+                                    container.Dispose();
+                            }
                         }
                     }
                 }
@@ -471,7 +477,7 @@ namespace RAID
                             {
                                 if (Is_Guest)
                                 {
-                                    if (Gamer.SignedInGamers[(PlayerIndex)Primary_Pad].IsGuest)
+                                    if (Gamer.SignedInGamers[(PlayerIndex)Primary_Pad] == null || Gamer.SignedInGamers[(PlayerIndex)Primary_Pad].IsGuest)
                                     {
                                         Error_Call((PlayerIndex)Primary_Pad, "Sign In", "GUEST Profiles are NOT supported in this game.  Please Sign In to a LOCAL Profile.  You can create a new LOCAL profile by pressing [Y] at the Sign In screen.", new List<string> { "Ok" }, MessageBoxIcon.Warning);
                                     }

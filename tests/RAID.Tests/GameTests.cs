@@ -305,6 +305,21 @@ namespace RAID.Tests
             p.Set("storagedevice", null);
             p.Call("Check_Profile");
             Assert.Equal("Select Storage Device", p.Error.Title);
+
+            // A guest who signs out leaves the primary pad's slot empty.
+            FieldInfo slot = typeof(Microsoft.Xna.Framework.GamerServices.SignedInGamerCollection).GetField("one", BindingFlags.NonPublic | BindingFlags.Instance);
+            slot.SetValue(Microsoft.Xna.Framework.GamerServices.Gamer.SignedInGamers, null);
+            try
+            {
+                p.Set("Is_Guest", true);
+                p.Error.Warned = false;
+                p.Call("Check_Profile");
+                Assert.StartsWith("GUEST Profiles are NOT supported", p.Error.Text);
+            }
+            finally
+            {
+                Microsoft.Xna.Framework.GamerServices.Guide.ShowSignIn(1, false);
+            }
         }
     }
 }
