@@ -67,12 +67,14 @@ Public Class Paritate
     Private Sub Scriere()
         Dim a As String
         a = "paritate.bmp"
+        Dim old As Image = PictureBox1.Image
         Try
             PictureBox1.Image = Image.FromFile(a)
         Catch ex As FileNotFoundException
             MsgBox("Lipseste fisirul imagine paritate.bmp")
             Exit Sub
         End Try
+        If old IsNot Nothing Then old.Dispose()
         Label1.Text = "Scrierea unei date pe o fasie de disc si actualizarea paritatii"
 
     End Sub
@@ -82,12 +84,14 @@ Public Class Paritate
     Private Sub Refacere()
         Dim a As String
         a = "reconstructie.bmp"
+        Dim old As Image = PictureBox1.Image
         Try
             PictureBox1.Image = Image.FromFile(a)
         Catch ex As FileNotFoundException
             MsgBox("Lipseste fisirul imagine reconstructie.bmp")
             Exit Sub
         End Try
+        If old IsNot Nothing Then old.Dispose()
         Label1.Text = "Reconstructia datelor pe o fasie de disc"
     End Sub
 
