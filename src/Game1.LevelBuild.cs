@@ -33,18 +33,18 @@ namespace RAID
 
       if (Hardcore)
       {
-        int happy = 0;
+        int floor_cells = 0;
         for (int x = 0; x < image_map.Width; x++)
         {
           for (int y = 0; y < image_map.Height; y++)
           {
-            if (colors[x + y * image_map.Width].R == 255 && colors[x + y * image_map.Width].G == 255 && colors[x + y * image_map.Width].B != 255) happy += 1;
+            if (colors[x + y * image_map.Width].R == 255 && colors[x + y * image_map.Width].G == 255 && colors[x + y * image_map.Width].B != 255) floor_cells += 1;
           }
         }
 
-        // happy counts cells with full red and green but not full blue. The person count is drawn
-        // from happy/32 to happy/16, e.g. 320 such cells gives 10 to 20.
-        int number = MyMath.GetRandomInteger(happy / 16 / 2, happy / 16);
+        // floor_cells counts cells with full red and green but not full blue. The person count is
+        // drawn from floor_cells/32 to floor_cells/16, e.g. 320 such cells gives 10 to 20.
+        int number = MyMath.GetRandomInteger(floor_cells / 16 / 2, floor_cells / 16);
         // Fewer than 32 such cells makes the range zero, so at least one person is always placed.
         if (number == 0) number = 1;
         for (int i = 0; i < number; i++)

@@ -373,9 +373,9 @@ namespace RAID
                     }
                 }
 
-            // Person_Draw2 runs last, so whatever it draws sits above the roofs, HUD and prompts.
-            // Like Person_Draw, it is skipped while paused.
-            if (Pause == false) Person_Draw2();
+            // Target_Person_Draw runs last, so whatever it draws sits above the roofs, HUD and
+            // prompts. Like Person_Draw, it is skipped while paused.
+            if (Pause == false) Target_Person_Draw();
         }
     }
 }

@@ -11,7 +11,7 @@ using Microsoft.Xna.Framework.Storage;
 #endregion
 namespace RAID {
 	public partial class Game1 : Game {
-		private void Person_Draw2() {
+		private void Target_Person_Draw() {
 			for (int i = 0; i < Person.Count; i++) {
 				if (Person[i].Active) {
 					// A hostile is drawn only when it is the Target, is alive, and stands on a
