@@ -25,12 +25,12 @@ namespace RAID
             for (int X = 0; X < Grid.GetLength(0); X++)
                 for (int Y = 0; Y < Grid.GetLength(1); Y++)
                     if (Grid[X, Y].R == 255 && Grid[X, Y].G == 255 && Grid[X, Y].B != 255)
-                        spriteBatch.Draw(image_floor[(int)Grid[X, Y].B], Building_Position + new Vector2(X * Grid_Size, Y * Grid_Size) + Shake, Color.White);
+                        spriteBatch.Draw(image_floor[Grid[X, Y].B], Building_Position + new Vector2(X * Grid_Size, Y * Grid_Size) + Shake, Color.White);
 
             //Hostiles In Pool
             for (int i = 0; i < Person.Count; i++)
                 if (Person[i].Active == true && Person[i].Type == person_type.Hostile && Roof[(int)Person[i].Grid.X, (int)Person[i].Grid.Y] == Color.White && Person[i].Dead == true)
-                    spriteBatch.Draw(image_pool, Person[i].Position + Center + MyMath.GetVector(Person[i].Rotation + MathHelper.ToRadians(Person[i].Pool_Angle)) * Person[i].Pool_Distance + Shake, null, new Color((byte)64, (byte)0, (byte)0, (byte)(128)), 0.0F, new Vector2(image_pool.Width / 2, image_pool.Height / 2), MathHelper.Lerp(0.0F, 1.0F, Person[i].Pool / Person[i].Pool_Max), SpriteEffects.None, 0.0F);
+                    spriteBatch.Draw(image_pool, Person[i].Position + Center + MyMath.GetVector(Person[i].Rotation + MathHelper.ToRadians(Person[i].Pool_Angle)) * Person[i].Pool_Distance + Shake, null, new Color(64, 0, 0, 128), 0.0F, new Vector2(image_pool.Width / 2, image_pool.Height / 2), MathHelper.Lerp(0.0F, 1.0F, Person[i].Pool / Person[i].Pool_Max), SpriteEffects.None, 0.0F);
 
             //Walls
             for (int X = 0; X < Grid.GetLength(0); X++)
@@ -40,26 +40,26 @@ namespace RAID
                         //Wall
                         spriteBatch.Draw(image_wall[Wall], Building_Position + new Vector2(X * Grid_Size, Y * Grid_Size) + Shake, Color.White);
                         //Shadows
-                        spriteBatch.Draw(image_wall[Wall], Building_Position + new Vector2(X * Grid_Size, Y * Grid_Size) + Shake, new Color((byte)(0), (byte)(0), (byte)(0), (byte)(128)));
+                        spriteBatch.Draw(image_wall[Wall], Building_Position + new Vector2(X * Grid_Size, Y * Grid_Size) + Shake, new Color(0, 0, 0, 128));
                     }
-                    else if (Grid[X,Y] == new Color((byte)(255),(byte)(0),(byte)(128)))
+                    else if (Grid[X,Y] == new Color(255, 0, 128))
                     {
                         //Wall
                         spriteBatch.Draw(image_wall[Wall], Building_Position + new Vector2(X * Grid_Size, Y * Grid_Size) + Shake, Color.White);
                         //Shadows
-                        spriteBatch.Draw(image_wall[Wall], Building_Position + new Vector2(X * Grid_Size, Y * Grid_Size) + Shake, new Color((byte)(0), (byte)(0), (byte)(0), (byte)(128)));
+                        spriteBatch.Draw(image_wall[Wall], Building_Position + new Vector2(X * Grid_Size, Y * Grid_Size) + Shake, new Color(0, 0, 0, 128));
                     }
 
             //Borders
             for (int X = 0; X < Grid.GetLength(0); X++)
                 for (int Y = 0; Y < Grid.GetLength(1); Y++)
                     if (Grid[X, Y].R == 0 && Grid[X, Y].G == 0)
-                        spriteBatch.Draw(image_wall[(int)Grid[X, Y].B], Building_Position + new Vector2(X * Grid_Size, Y * Grid_Size) + Center + Shake, null, Color.Black, 0.0F, new Vector2(image_wall[(int)Grid[X, Y].B].Width / 2, image_wall[(int)Grid[X, Y].B].Height / 2), 1.25F, SpriteEffects.None, 0.0F);
+                        spriteBatch.Draw(image_wall[Grid[X, Y].B], Building_Position + new Vector2(X * Grid_Size, Y * Grid_Size) + Center + Shake, null, Color.Black, 0.0F, new Vector2(image_wall[Grid[X, Y].B].Width / 2, image_wall[Grid[X, Y].B].Height / 2), 1.25F, SpriteEffects.None, 0.0F);
 
             //Walls
             for (int X = 0; X < Grid.GetLength(0); X++)
                 for (int Y = 0; Y < Grid.GetLength(1); Y++)
-                    if (Grid[X, Y] != new Color((byte)(255),(byte)(128),(byte)(0)))
+                    if (Grid[X, Y] != new Color(255, 128, 0))
                     {
                         //Inline Hall Tile
                         if (Grid[X, Y].R == 0 && Grid[X, Y].G == 255 && Grid[X, Y].B != 255)
@@ -86,10 +86,10 @@ namespace RAID
                         }
                         //Wall
                         else if (Grid[X, Y].R == 0 && Grid[X, Y].G == 0)
-                            spriteBatch.Draw(image_wall[(int)Grid[X, Y].B], Building_Position + new Vector2(X * Grid_Size, Y * Grid_Size) + Shake, Color.White);
+                            spriteBatch.Draw(image_wall[Grid[X, Y].B], Building_Position + new Vector2(X * Grid_Size, Y * Grid_Size) + Shake, Color.White);
                     }
                     else
-                        spriteBatch.Draw(image_tile, Building_Position + new Vector2(X * Grid_Size, Y * Grid_Size) + Shake, null, new Color((byte)(0), (byte)(0), (byte)(0), (byte)(128)));
+                        spriteBatch.Draw(image_tile, Building_Position + new Vector2(X * Grid_Size, Y * Grid_Size) + Shake, null, new Color(0, 0, 0, 128));
 
             //Windows
             for (int i = 0; i < Windows.Count; i++)
@@ -135,24 +135,24 @@ namespace RAID
                     if (Person[i].Was_Sniped == true || Person[i].Life_Max == 1)
                     {
                         //Draw Shot 1 Blood
-                        spriteBatch.Draw(image_pool, Person[i].Position + Center + MyMath.GetVector(Person[i].Rotation + MathHelper.ToRadians(Person[i].Shot1_Angle)) * Person[i].Shot1_Distance + Shake, null, new Color((byte)64, (byte)0, (byte)0, (byte)(128)), 0.0F, new Vector2(image_pool.Width / 2, image_pool.Height / 2), MathHelper.Lerp(0.0F, 0.2F, Person[i].Pool / Person[i].Pool_Max), SpriteEffects.None, 0.0F);
+                        spriteBatch.Draw(image_pool, Person[i].Position + Center + MyMath.GetVector(Person[i].Rotation + MathHelper.ToRadians(Person[i].Shot1_Angle)) * Person[i].Shot1_Distance + Shake, null, new Color(64, 0, 0, 128), 0.0F, new Vector2(image_pool.Width / 2, image_pool.Height / 2), MathHelper.Lerp(0.0F, 0.2F, Person[i].Pool / Person[i].Pool_Max), SpriteEffects.None, 0.0F);
 
                         //Draw Shot 1 Bullethole
-                        spriteBatch.Draw(image_pool, Person[i].Position + Center + MyMath.GetVector(Person[i].Rotation + MathHelper.ToRadians(Person[i].Shot1_Angle)) * Person[i].Shot1_Distance + Shake, null, new Color((byte)16, (byte)0, (byte)0, (byte)(128)), 0.0F, new Vector2(image_pool.Width / 2, image_pool.Height / 2), 0.025F, SpriteEffects.None, 0.0F);
+                        spriteBatch.Draw(image_pool, Person[i].Position + Center + MyMath.GetVector(Person[i].Rotation + MathHelper.ToRadians(Person[i].Shot1_Angle)) * Person[i].Shot1_Distance + Shake, null, new Color(16, 0, 0, 128), 0.0F, new Vector2(image_pool.Width / 2, image_pool.Height / 2), 0.025F, SpriteEffects.None, 0.0F);
                     }
                     else
                     {
                         //Draw Shot 1 Blood
-                        spriteBatch.Draw(image_pool, Person[i].Position + Center + MyMath.GetVector(Person[i].Rotation + MathHelper.ToRadians(Person[i].Shot1_Angle)) * Person[i].Shot1_Distance + Shake, null, new Color((byte)64, (byte)0, (byte)0, (byte)(128)), 0.0F, new Vector2(image_pool.Width / 2, image_pool.Height / 2), MathHelper.Lerp(0.0F, 0.2F, Person[i].Pool / Person[i].Pool_Max), SpriteEffects.None, 0.0F);
+                        spriteBatch.Draw(image_pool, Person[i].Position + Center + MyMath.GetVector(Person[i].Rotation + MathHelper.ToRadians(Person[i].Shot1_Angle)) * Person[i].Shot1_Distance + Shake, null, new Color(64, 0, 0, 128), 0.0F, new Vector2(image_pool.Width / 2, image_pool.Height / 2), MathHelper.Lerp(0.0F, 0.2F, Person[i].Pool / Person[i].Pool_Max), SpriteEffects.None, 0.0F);
 
                         //Draw Shot 2 Blood
-                        spriteBatch.Draw(image_pool, Person[i].Position + Center + MyMath.GetVector(Person[i].Rotation + MathHelper.ToRadians(Person[i].Shot2_Angle)) * Person[i].Shot2_Distance + Shake, null, new Color((byte)64, (byte)0, (byte)0, (byte)(128)), 0.0F, new Vector2(image_pool.Width / 2, image_pool.Height / 2), MathHelper.Lerp(0.0F, 0.2F, Person[i].Pool / Person[i].Pool_Max), SpriteEffects.None, 0.0F);
+                        spriteBatch.Draw(image_pool, Person[i].Position + Center + MyMath.GetVector(Person[i].Rotation + MathHelper.ToRadians(Person[i].Shot2_Angle)) * Person[i].Shot2_Distance + Shake, null, new Color(64, 0, 0, 128), 0.0F, new Vector2(image_pool.Width / 2, image_pool.Height / 2), MathHelper.Lerp(0.0F, 0.2F, Person[i].Pool / Person[i].Pool_Max), SpriteEffects.None, 0.0F);
 
                         //Draw Shot 1 Bullethole
-                        spriteBatch.Draw(image_pool, Person[i].Position + Center + MyMath.GetVector(Person[i].Rotation + MathHelper.ToRadians(Person[i].Shot1_Angle)) * Person[i].Shot1_Distance + Shake, null, new Color((byte)16, (byte)0, (byte)0, (byte)(128)), 0.0F, new Vector2(image_pool.Width / 2, image_pool.Height / 2), 0.025F, SpriteEffects.None, 0.0F);
+                        spriteBatch.Draw(image_pool, Person[i].Position + Center + MyMath.GetVector(Person[i].Rotation + MathHelper.ToRadians(Person[i].Shot1_Angle)) * Person[i].Shot1_Distance + Shake, null, new Color(16, 0, 0, 128), 0.0F, new Vector2(image_pool.Width / 2, image_pool.Height / 2), 0.025F, SpriteEffects.None, 0.0F);
 
                         //Draw Shot 2 Bullethole
-                        spriteBatch.Draw(image_pool, Person[i].Position + Center + MyMath.GetVector(Person[i].Rotation + MathHelper.ToRadians(Person[i].Shot2_Angle)) * Person[i].Shot2_Distance + Shake, null, new Color((byte)16, (byte)0, (byte)0, (byte)(128)), 0.0F, new Vector2(image_pool.Width / 2, image_pool.Height / 2), 0.025F, SpriteEffects.None, 0.0F);
+                        spriteBatch.Draw(image_pool, Person[i].Position + Center + MyMath.GetVector(Person[i].Rotation + MathHelper.ToRadians(Person[i].Shot2_Angle)) * Person[i].Shot2_Distance + Shake, null, new Color(16, 0, 0, 128), 0.0F, new Vector2(image_pool.Width / 2, image_pool.Height / 2), 0.025F, SpriteEffects.None, 0.0F);
                     }
                 }
 

@@ -36,26 +36,26 @@ namespace RAID
                     // and Move_Amount -100 put it 100 px from centre: scale 0.24 at ratio 0, 0.3
                     // at ratio 1.
                     if (i == MIROVIA.Image)
-                        spriteBatch.Draw(image_covers[i], new Vector2(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount, y), null, Color.White, 0f, new Vector2((float)(image_covers[i].Width / 2), (float)(image_covers[i].Height / 2)), MathHelper.Lerp(0.25f - 0.0001f * Math.Abs((float)(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount - 640)), 0.3f, (float)MIROVIA.Move_Duration/(float)MIROVIA.Duration_Max), SpriteEffects.None, 0f);
+                        spriteBatch.Draw(image_covers[i], new Vector2(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount, y), null, Color.White, 0f, new Vector2(image_covers[i].Width / 2, image_covers[i].Height / 2), MathHelper.Lerp(0.25f - 0.0001f * Math.Abs(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount - 640), 0.3f, (float)MIROVIA.Move_Duration/MIROVIA.Duration_Max), SpriteEffects.None, 0f);
                     else if (MIROVIA.Move_Amount < 0 && i == MIROVIA.Image+1)
-                        spriteBatch.Draw(image_covers[i], new Vector2(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount, y), null, Color.White, 0f, new Vector2((float)(image_covers[i].Width / 2), (float)(image_covers[i].Height / 2)), MathHelper.Lerp(0.3f, 0.25f - 0.0001f * Math.Abs((float)(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount - 640)), (float)MIROVIA.Move_Duration/(float)MIROVIA.Duration_Max), SpriteEffects.None, 0f);
+                        spriteBatch.Draw(image_covers[i], new Vector2(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount, y), null, Color.White, 0f, new Vector2(image_covers[i].Width / 2, image_covers[i].Height / 2), MathHelper.Lerp(0.3f, 0.25f - 0.0001f * Math.Abs(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount - 640), (float)MIROVIA.Move_Duration/MIROVIA.Duration_Max), SpriteEffects.None, 0f);
                     else if (MIROVIA.Move_Amount > 0 && i == MIROVIA.Image-1)
-                        spriteBatch.Draw(image_covers[i], new Vector2(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount, y), null, Color.White, 0f, new Vector2((float)(image_covers[i].Width / 2), (float)(image_covers[i].Height / 2)), MathHelper.Lerp(0.3f, 0.25f - 0.0001f * Math.Abs((float)(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount - 640)), (float)MIROVIA.Move_Duration/(float)MIROVIA.Duration_Max), SpriteEffects.None, 0f);
+                        spriteBatch.Draw(image_covers[i], new Vector2(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount, y), null, Color.White, 0f, new Vector2(image_covers[i].Width / 2, image_covers[i].Height / 2), MathHelper.Lerp(0.3f, 0.25f - 0.0001f * Math.Abs(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount - 640), (float)MIROVIA.Move_Duration/MIROVIA.Duration_Max), SpriteEffects.None, 0f);
                     else
-                        spriteBatch.Draw(image_covers[i], new Vector2(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount, y), null, Color.White, 0f, new Vector2((float)(image_covers[i].Width / 2), (float)(image_covers[i].Height / 2)), 0.25f - 0.0001f * Math.Abs((float)(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount - 640)), SpriteEffects.None, 0f);
+                        spriteBatch.Draw(image_covers[i], new Vector2(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount, y), null, Color.White, 0f, new Vector2(image_covers[i].Width / 2, image_covers[i].Height / 2), 0.25f - 0.0001f * Math.Abs(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount - 640), SpriteEffects.None, 0f);
                 }
                 else
                 {
                     // Covers are spaced Duration_Max pixels apart around x 640, shifted by
                     // Move_Amount. Scale drops 0.0001 per pixel from centre, so a cover 200 px out
                     // draws at 0.23 and reaches 0 at 2500 px.
-                    spriteBatch.Draw(image_covers[i], new Vector2(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount, y), null, Color.White, 0f, new Vector2((float)(image_covers[i].Width / 2), (float)(image_covers[i].Height / 2)), 0.25f - 0.0001f * Math.Abs((float)(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount - 640)), SpriteEffects.None, 0f);
+                    spriteBatch.Draw(image_covers[i], new Vector2(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount, y), null, Color.White, 0f, new Vector2(image_covers[i].Width / 2, image_covers[i].Height / 2), 0.25f - 0.0001f * Math.Abs(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount - 640), SpriteEffects.None, 0f);
                 }
             }
             // Drawn after the loop so the centred cover sits on top of its neighbours at a fixed
             // 0.3.
             if (MIROVIA.Move_Duration == 0)
-                spriteBatch.Draw(image_covers[MIROVIA.Image], new Vector2(640, y), null, Color.White, 0f, new Vector2((float)(image_covers[MIROVIA.Image].Width / 2), (float)(image_covers[MIROVIA.Image].Height / 2)), 0.3f, SpriteEffects.None, 0f);
+                spriteBatch.Draw(image_covers[MIROVIA.Image], new Vector2(640, y), null, Color.White, 0f, new Vector2(image_covers[MIROVIA.Image].Width / 2, image_covers[MIROVIA.Image].Height / 2), 0.3f, SpriteEffects.None, 0f);
             else
             {
                 int i;
@@ -69,25 +69,25 @@ namespace RAID
                 // image_covers.
                 if (i < 0) i = image_covers.Length - 1;
                 if (i > image_covers.Length - 1) i = 0;
-                spriteBatch.Draw(image_covers[i], new Vector2(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount, y), null, Color.White, 0f, new Vector2((float)(image_covers[i].Width / 2), (float)(image_covers[i].Height / 2)), MathHelper.Lerp(0.3f, 0.25f - 0.0001f * Math.Abs((float)(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount - 640)), (float)MIROVIA.Move_Duration/(float)MIROVIA.Duration_Max), SpriteEffects.None, 0f);
+                spriteBatch.Draw(image_covers[i], new Vector2(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount, y), null, Color.White, 0f, new Vector2(image_covers[i].Width / 2, image_covers[i].Height / 2), MathHelper.Lerp(0.3f, 0.25f - 0.0001f * Math.Abs(640 + i * MIROVIA.Duration_Max - MIROVIA.Image * MIROVIA.Duration_Max + MIROVIA.Move_Amount - 640), (float)MIROVIA.Move_Duration/MIROVIA.Duration_Max), SpriteEffects.None, 0f);
             }
             for (int i = 0; i < image_covers.Length; i++)
             {
                 // Origin is the left edge and vertical middle, so thumbnail i starts at x 64 + i *
                 // MIROVIA.Width on row 154.
-                spriteBatch.Draw(image_covers[i], new Vector2(64 + i * MIROVIA.Width, height), null, Color.White, 0f, new Vector2(0f, (float)(image_covers[i].Height / 2)), MIROVIA.Scale, SpriteEffects.None, 0f);
+                spriteBatch.Draw(image_covers[i], new Vector2(64 + i * MIROVIA.Width, height), null, Color.White, 0f, new Vector2(0f, image_covers[i].Height / 2), MIROVIA.Scale, SpriteEffects.None, 0f);
             }
             // Takes the size of cover 0 for every thumbnail, so the marker only lines up when all
             // covers share that size.
-            spriteBatch.Draw(image_mirovia_arrow, new Vector2(64 + (image_covers[0].Width / 2) * MIROVIA.Scale + MIROVIA.Image * MIROVIA.Width, height + (image_covers[0].Height / 2) * MIROVIA.Scale), null, Color.LightGreen, 0f, new Vector2((float)(image_mirovia_arrow.Width / 2), 0f), 1f, SpriteEffects.None, 0f);
-            spriteBatch.Draw(image_mirovia_controls, new Vector2(640, 648 - image_mirovia_controls.Height), null, Color.White, 0f, new Vector2((float)(image_mirovia_controls.Width / 2), 0f), 1f, SpriteEffects.None, 0f);
+            spriteBatch.Draw(image_mirovia_arrow, new Vector2(64 + (image_covers[0].Width / 2) * MIROVIA.Scale + MIROVIA.Image * MIROVIA.Width, height + (image_covers[0].Height / 2) * MIROVIA.Scale), null, Color.LightGreen, 0f, new Vector2(image_mirovia_arrow.Width / 2, 0f), 1f, SpriteEffects.None, 0f);
+            spriteBatch.Draw(image_mirovia_controls, new Vector2(640, 648 - image_mirovia_controls.Height), null, Color.White, 0f, new Vector2(image_mirovia_controls.Width / 2, 0f), 1f, SpriteEffects.None, 0f);
             spriteBatch.Draw(image_control_back, new Vector2(128f, 648 - image_control_back.Height / 2), null, Color.White, 0f, new Vector2(0f, image_control_back.Height / 2), 1f, SpriteEffects.None, 0f);
             spriteBatch.DrawString(Font, "BACK", new Vector2(128 + image_control_back.Width + 5, 648 - image_control_back.Height / 2 + 2), Color.White, 0f, new Vector2(0f, Font.MeasureString("0").Y / 2), 0.75f, SpriteEffects.None, 0f);
 
             // Drawn last so the zoom covers everything. It moves from the carousel row to screen
             // centre and scales from 0.3 to 1 as Zoom_Timer approaches Zoom_Timer_Max.
             if (MIROVIA.Zoom_Timer > 0f)
-                spriteBatch.Draw(image_covers[MIROVIA.Image], Vector2.Lerp(new Vector2(640, y), new Vector2(640, 360), MIROVIA.Zoom_Timer / MIROVIA.Zoom_Timer_Max), null, Color.White, 0f, new Vector2((float)(image_covers[MIROVIA.Image].Width / 2), (float)(image_covers[MIROVIA.Image].Height / 2)), MathHelper.Lerp(0.3f, 1f, MIROVIA.Zoom_Timer / MIROVIA.Zoom_Timer_Max), SpriteEffects.None, 0f);
+                spriteBatch.Draw(image_covers[MIROVIA.Image], Vector2.Lerp(new Vector2(640, y), new Vector2(640, 360), MIROVIA.Zoom_Timer / MIROVIA.Zoom_Timer_Max), null, Color.White, 0f, new Vector2(image_covers[MIROVIA.Image].Width / 2, image_covers[MIROVIA.Image].Height / 2), MathHelper.Lerp(0.3f, 1f, MIROVIA.Zoom_Timer / MIROVIA.Zoom_Timer_Max), SpriteEffects.None, 0f);
 
         }
     }

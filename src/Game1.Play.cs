@@ -97,7 +97,7 @@ namespace RAID
 
                 //We have finished the stage!
                 int time = 60 - (int)(Timer / 60);
-                time = (int)MathHelper.Clamp(time, 0, 60);
+                time = MathHelper.Clamp(time, 0, 60);
 
                 Score_Target += time; //Calculate time and add to score
 
@@ -332,7 +332,7 @@ namespace RAID
             if(Person[target].Time < Person[target].Time_Max && Person[target].Shot_Gun == false)
                 Drug.Add(new drug(Person[target].Position + Center + MyMath.GetVector(Person[target].Rotation + MathHelper.ToRadians(Person[target].Spray_Angle)) * Person[target].Spray_Distance, 
                                   new Vector2(480, 360 - image_levels[Level, 0].Height * Grid_Size / 2 + image_drug[0].Height / 2 + Grid_Size / 2), 
-                                  (int)MathHelper.Lerp(4, 0, (float)Person[target].Time / (float)Person[target].Time_Max)
+                                  (int)MathHelper.Lerp(4, 0, (float)Person[target].Time / Person[target].Time_Max)
                                   ));
 
             Person[target].Dead = true;

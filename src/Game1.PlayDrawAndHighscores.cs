@@ -63,7 +63,7 @@ namespace RAID
                 // As Music_Countdown runs from 120 down to 0, the "get ready" banner grows from
                 // scale 1 to 2.
                 if (Breached == true && Music_Countdown > 0)
-                    spriteBatch.Draw(image_getready, new Vector2(640, 360), null, Color.White, 0f, new Vector2(image_getready.Width / 2, image_getready.Height / 2), MathHelper.Lerp(2f, 1f, (float)Music_Countdown / 120f), SpriteEffects.None, 0f);
+                    spriteBatch.Draw(image_getready, new Vector2(640, 360), null, Color.White, 0f, new Vector2(image_getready.Width / 2, image_getready.Height / 2), MathHelper.Lerp(2f, 1f, Music_Countdown / 120f), SpriteEffects.None, 0f);
 
                 Drug_Draw();
 
@@ -73,7 +73,7 @@ namespace RAID
                 // A white flash lasting 10 frames: a value of 10 gives full opacity, 5 gives about
                 // half.
                 if (Screen_Flash > 0)
-                    spriteBatch.Draw(image_box, new Rectangle(0, 0, 1280, 720), new Color((byte)255, (byte)255, (byte)255, (byte)MathHelper.Lerp(0f, 255f, (float)Screen_Flash / 10f)));
+                    spriteBatch.Draw(image_box, new Rectangle(0, 0, 1280, 720), new Color((byte)255, (byte)255, (byte)255, (byte)MathHelper.Lerp(0f, 255f, Screen_Flash / 10f)));
 
                 #region Lose Sequence
                 if (Lose == true)
@@ -81,9 +81,9 @@ namespace RAID
                     // The lose flash lasts 240 frames in total. Above 120 the red overlay fades
                     // in: at 240 alpha is 0, at 180 it is about 127. Below 120 it fades back out.
                     if (Lose_Counter > 120f)
-                        spriteBatch.Draw(image_box, new Rectangle(0, 0, 1280, 720), new Color((byte)255, (byte)0, (byte)0, (byte)MathHelper.Lerp(255f, 0f, ((float)Lose_Counter - 120f) / 120f)));
+                        spriteBatch.Draw(image_box, new Rectangle(0, 0, 1280, 720), new Color((byte)255, (byte)0, (byte)0, (byte)MathHelper.Lerp(255f, 0f, (Lose_Counter - 120f) / 120f)));
                     else
-                        spriteBatch.Draw(image_box, new Rectangle(0, 0, 1280, 720), new Color((byte)255, (byte)0, (byte)0, (byte)MathHelper.Lerp(0f, 255f, (float)Lose_Counter / 120f)));
+                        spriteBatch.Draw(image_box, new Rectangle(0, 0, 1280, 720), new Color((byte)255, (byte)0, (byte)0, (byte)MathHelper.Lerp(0f, 255f, Lose_Counter / 120f)));
                 }
                 #endregion
 

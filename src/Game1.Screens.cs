@@ -200,7 +200,7 @@ namespace RAID {
 			// Each cover gets an equal share of a 1152-pixel strip and is scaled from full screen
 			// width; with 6 covers that is 192 pixels and a scale of 0.15.
 			MIROVIA.Width = 1152 / image_covers.Length;
-			MIROVIA.Scale = (float) MIROVIA.Width / (float) 1280;
+			MIROVIA.Scale = (float) MIROVIA.Width / 1280;
 		}
 		private void MIROVIA_Nav() {
 			Control = GamePad.GetState((PlayerIndex) Primary_Pad);
@@ -212,7 +212,7 @@ namespace RAID {
 				// changes when it lands exactly on zero, so Duration_Max must be a whole multiple
 				// of both Speed_Dpad and Speed_LS; otherwise it steps past zero and the carousel
 				// never settles.
-				MIROVIA.Move_Duration -= (int) Math.Abs(MIROVIA.Move_Speed);
+				MIROVIA.Move_Duration -= Math.Abs(MIROVIA.Move_Speed);
 				MIROVIA.Move_Amount += MIROVIA.Move_Speed;
 				if (MIROVIA.Move_Duration == 0) {
 					// A negative speed slides the row left and brings the next cover in, so the
