@@ -65,11 +65,9 @@ Public Class Paritate
     ''' previous text. Other load errors are not caught here.
     ''' </summary>
     Private Sub Scriere()
-        Dim a As String
-        a = "paritate.bmp"
         Dim old As Image = PictureBox1.Image
         Try
-            PictureBox1.Image = Image.FromFile(a)
+            PictureBox1.Image = Image.FromFile("paritate.bmp")
         Catch ex As FileNotFoundException
             MsgBox("Lipseste fisirul imagine paritate.bmp")
             Exit Sub
@@ -82,11 +80,9 @@ Public Class Paritate
     ''' Works like Scriere, but for the rebuild diagram.
     ''' </summary>
     Private Sub Refacere()
-        Dim a As String
-        a = "reconstructie.bmp"
         Dim old As Image = PictureBox1.Image
         Try
-            PictureBox1.Image = Image.FromFile(a)
+            PictureBox1.Image = Image.FromFile("reconstructie.bmp")
         Catch ex As FileNotFoundException
             MsgBox("Lipseste fisirul imagine reconstructie.bmp")
             Exit Sub

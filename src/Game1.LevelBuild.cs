@@ -16,8 +16,7 @@ namespace RAID
       // starts at x = 640 - 160 = 480.
       Building_Position = new Vector2(640 - image_map.Width * Grid_Size / 2, 360 - image_map.Height * Grid_Size / 2);
 
-      int size = image_map.Width * image_map.Height;
-      Color[] colors = new Color[size];
+      Color[] colors = new Color[image_map.Width * image_map.Height];
       image_map.GetData(colors);
       Grid = new Color[image_map.Width, image_map.Height];
       for (int x = 0; x < image_map.Width; x++)
@@ -138,8 +137,7 @@ namespace RAID
 
       // The roof image is read into its own array and does not change Grid.
       image_map = image_levels[Level, 1];
-      size = image_map.Width * image_map.Height;
-      colors = new Color[size];
+      colors = new Color[image_map.Width * image_map.Height];
       image_map.GetData(colors);
       Roof = new Color[image_map.Width, image_map.Height];
       for (int x = 0; x < image_map.Width; x++)

@@ -345,11 +345,9 @@ namespace RAID
 
             for (int i = 0; i < 50; i++)
             {
-                Vector2 v;
-
                 // Blood flies away from the shooter, through 180° plus or minus 45° of spread, at
                 // a random speed from 1 to 40.
-                v = MyMath.GetVector(MathHelper.ToRadians(MathHelper.ToDegrees(MyMath.GetAngle(MyMath.PointTo(Person[0].Position + Center, Person[target].Position))) + 180 + MyMath.Lerp(-45, 45)));
+                Vector2 v = MyMath.GetVector(MathHelper.ToRadians(MathHelper.ToDegrees(MyMath.GetAngle(MyMath.PointTo(Person[0].Position + Center, Person[target].Position))) + 180 + MyMath.Lerp(-45, 45)));
                 Shrap.Add(new shrap(image_blood, Person[target].Position + Center + MyMath.GetVector(Person[target].Rotation + MathHelper.ToRadians(Person[target].Spray_Angle)) * Person[target].Spray_Distance, v * MyMath.Lerp(1, 40), new Color(128, 0, 0)));
             }
 
