@@ -456,7 +456,7 @@ namespace RAID
             savegamedata.Hardcore_Unlocked = Hardcore_Unlocked;
         }
 
-        //3. This section manages profile usage.  Certain states are exempt from this version of the system below.  They are loading, until
+        //This section manages profile usage.  Certain states are exempt from this version of the system below.  They are loading, until
         //the profile is already checked...  Splash, until they have a chance to choose...  and title, until they press start...
         void Check_Profile()
         {
@@ -540,7 +540,7 @@ namespace RAID
                 }
             }
         }
-        //4. Checks to see if the player is in trial mode.  If not, it debugs certain trial-mode controls.
+        //Checks to see if the player is in trial mode.  If not, it debugs certain trial-mode controls.
         void Check_Trial_Mode()
         {
             // Runs once when the game is bought. It resets the menu cursor because the full game's

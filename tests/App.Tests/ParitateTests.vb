@@ -1,4 +1,4 @@
-' Jobs 14-16 of the parity form (JOBS.md), driven through the real form: Show runs its Load, and
+' The parity form, driven for real: Show runs its Load, and
 ' each cell's Validated is raised as Tab would raise it. Each test runs in a fresh folder holding
 ' the two diagrams, because the form reads them from the current directory.
 Public Class ParitateTests
@@ -54,21 +54,21 @@ Public Class ParitateTests
         End Using
     End Sub
 
-    <Fact> Sub Job14_LoadFillsCellsAndParity()
+    <Fact> Sub LoadFillsCellsAndParity()
         Assert.Equal({"20", "27", "14", "9", "2"}, Parity.Select(Function(p) Cell(p).Text))
         Assert.Equal("5", Cell(5).Text)
         Shows(Writing, "paritate.bmp")
         Assert.StartsWith("Daca se schimba", C("Label7").Text)
     End Sub
 
-    <Fact> Sub Job15_NumberUpdatesItsStripeParity()
+    <Fact> Sub NumberUpdatesItsStripeParity()
         C("Label1").Text = ""
         Enter(5, "7")
         Assert.Equal("22", Cell(25).Text)
         Shows(Writing, "paritate.bmp")
     End Sub
 
-    <Fact> Sub Job16_LettersAreRebuilt()
+    <Fact> Sub LettersAreRebuilt()
         Enter(9, "abc")
         Assert.Equal("9", Cell(9).Text)
         Assert.Equal("27", Cell(19).Text)

@@ -11,14 +11,14 @@ using Xunit;
 namespace RAID.Tests
 {
     /// <summary>
-    /// One test a job of the game (JOBS.md 1..13), each through a real Game1 and the pad stand-in.
+    /// One test for each thing the game does, each through a real Game1 and the pad stand-in.
     /// </summary>
     public class GameTests
     {
         static readonly Keys[] Pad = { Keys.A, Keys.B, Keys.X, Keys.Y };
 
         [Fact]
-        public void Job01_StartLoadsAllContentAndRunsTheSplashToTheTitle()
+        public void StartLoadsAllContentAndRunsTheSplashToTheTitle()
         {
             using Play p = new Play();
             p.Frames(1);
@@ -37,7 +37,7 @@ namespace RAID.Tests
         }
 
         [Fact]
-        public void Job06_BreachShootPickupAndNextDoor()
+        public void BreachShootPickupAndNextDoor()
         {
             using Play p = new Play();
             p.ToPlay();
@@ -78,7 +78,7 @@ namespace RAID.Tests
         }
 
         [Fact]
-        public void Job02_StartLoadsTheProfileAndSaveIntoTheMenuAndBackReturns()
+        public void StartLoadsTheProfileAndSaveIntoTheMenuAndBackReturns()
         {
             using Play p = new Play();
             p.ToMenu();
@@ -93,7 +93,7 @@ namespace RAID.Tests
         }
 
         [Fact]
-        public void Job03_BInTheMenuTurnsTheMusicOffAndOn()
+        public void BInTheMenuTurnsTheMusicOffAndOn()
         {
             using Play p = new Play();
             p.ToMenu();
@@ -104,7 +104,7 @@ namespace RAID.Tests
         }
 
         [Fact]
-        public void Job04_UnlockInTrialWithoutALiveProfileSaysSo()
+        public void UnlockInTrialWithoutALiveProfileSaysSo()
         {
             using Play p = new Play();
             p.ToMenu();
@@ -114,7 +114,7 @@ namespace RAID.Tests
         }
 
         [Fact]
-        public void Job05_GallerySlidesWrapsZoomsAndCloses()
+        public void GallerySlidesWrapsZoomsAndCloses()
         {
             using Play p = new Play();
             p.ToMenu();
@@ -141,7 +141,7 @@ namespace RAID.Tests
         }
 
         [Fact]
-        public void Job07_SniperMarkMovesThenKillsThroughAWindow()
+        public void SniperMarkMovesThenKillsThroughAWindow()
         {
             using Play p = new Play();
             p.ToPlay();
@@ -167,7 +167,7 @@ namespace RAID.Tests
         }
 
         [Fact]
-        public void Job08_DyingCostsAContinueThenTrialEndsAtTheTitle()
+        public void DyingCostsAContinueThenTrialEndsAtTheTitle()
         {
             using Play p = new Play();
             p.ToPlay();
@@ -191,7 +191,7 @@ namespace RAID.Tests
         }
 
         [Fact]
-        public void Job09_PauseShowsTheVideoAndQuitAsksFirst()
+        public void PauseShowsTheVideoAndQuitAsksFirst()
         {
             using Play p = new Play();
             p.ToPlay();
@@ -214,7 +214,7 @@ namespace RAID.Tests
         }
 
         [Fact]
-        public void Job10_TrialStopsAtStage17WithTheUnlockPrompt()
+        public void TrialStopsAtStage17WithTheUnlockPrompt()
         {
             using Play p = new Play();
             p.ToPlay();
@@ -229,7 +229,7 @@ namespace RAID.Tests
         }
 
         [Fact]
-        public void Job11_HardcorePlacesPersonsAtRandomWithTheSniperAndNoRules()
+        public void HardcorePlacesPersonsAtRandomWithTheSniperAndNoRules()
         {
             using Play p = new Play();
             p.ToMenu();
@@ -247,7 +247,7 @@ namespace RAID.Tests
         }
 
         [Fact]
-        public void Job12_FullGameScoreIsNamedSortedSavedAndReadBack()
+        public void FullGameScoreIsNamedSortedSavedAndReadBack()
         {
             string saves;
             Microsoft.Xna.Framework.GamerServices.Guide.IsTrialMode = false;
@@ -279,7 +279,7 @@ namespace RAID.Tests
         }
 
         [Fact]
-        public void Job12_BrokenSaveFileGivesFileLoadError()
+        public void BrokenSaveFileGivesFileLoadError()
         {
             using Play p = new Play();
             Directory.CreateDirectory(Path.GetDirectoryName(p.Save));
@@ -292,7 +292,7 @@ namespace RAID.Tests
         }
 
         [Fact]
-        public void Job13_ChangedProfileAndLostStorageRaiseTheirMessages()
+        public void ChangedProfileAndLostStorageRaiseTheirMessages()
         {
             using Play p = new Play();
             p.ToPlay();

@@ -7,7 +7,7 @@ using Xunit;
 namespace RAID.Tests
 {
     /// <summary>
-    /// The rules the jobs rest on, through the game's own methods.
+    /// The rules the game rests on, through its own methods.
     /// </summary>
     public class RulesTests
     {
