@@ -299,7 +299,7 @@ namespace RAID
 
                         Button.Target_Position = Person[i].Position + Center;
                         // On a breach the prompt snaps onto the target. Otherwise only its target
-                        // moves, presumably so it can glide there.
+                        // moves, and Play_Nav glides it there.
                         if (is_breach)
                             Button.Position = Button.Target_Position;
                         
@@ -327,7 +327,7 @@ namespace RAID
         private void Hostile_Killed(int target)
         {
             // A drug pickup drops only when the hostile was shot before its timer ran out, and not
-            // when it died by shotgun. The amount falls off linearly with elapsed time: Time =
+            // after it has fired its gun. The amount falls off linearly with elapsed time: Time =
             // Time_Max / 2 gives Lerp(4, 0, 0.5) = 2.
             if(Person[target].Time < Person[target].Time_Max && Person[target].Shot_Gun == false)
                 Drug.Add(new drug(Person[target].Position + Center + MyMath.GetVector(Person[target].Rotation + MathHelper.ToRadians(Person[target].Spray_Angle)) * Person[target].Spray_Distance, 
@@ -380,8 +380,8 @@ namespace RAID
                 Place_Swat();
             else
             {
-                // Clearing stage 49 unlocks hardcore once. The save request value is presumably a
-                // countdown before the save.
+                // Clearing stage 49 unlocks hardcore once. The save request value is a countdown
+                // of frames before the save.
                 if (Stage == 49)
                     if (Hardcore_Unlocked == false)
                     {
@@ -646,7 +646,7 @@ namespace RAID
                 if (Person[i].Active)
                 {
                     // Hostiles are drawn only when alive, in a revealed room, and not the current
-                    // target. The target is presumably drawn by the button code.
+                    // target. The target is drawn last, by Target_Person_Draw.
                     if (Person[i].Type == person_type.Hostile && Roof[(int)Person[i].Grid.X, (int)Person[i].Grid.Y] == Color.White && Person[i].Dead == false && i != Target)
                     {
                         // While recoiling, the sprite origin shifts 5 px so the body kicks back.

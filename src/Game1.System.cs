@@ -69,7 +69,7 @@ namespace RAID
 
             //Handle Standard Menu
             int max_items;
-            // In the full game the last menu item, presumably the unlock entry, is left out.
+            // In the full game the last menu item, the unlock entry, is left out.
             if (Guide.IsTrialMode)
                 max_items = Menu_Items.Length;
             else

@@ -216,8 +216,8 @@ namespace RAID {
 
                 else {
                     // State logic runs only when no fade is in progress, so input cannot change
-                    // state halfway through a transition. FadeTo presumably sets FadeTarget, and
-                    // FadeScreen in Draw moves Fade towards it.
+                    // state halfway through a transition. FadeTo sets FadeTarget, and FadeScreen
+                    // in Draw moves Fade towards it.
                     if( Fade == 0 && FadeTarget == 0 ) {
 
                         Check_Profile();
@@ -598,7 +598,7 @@ namespace RAID {
             Shake_Counter = 0;
 
             Timer = 0;
-            // Win_Counter starts full. This suggests it counts down once a level is cleared.
+            // Win_Counter starts full and counts down once the round has ended.
             Win_Counter = Win_Counter_Max;
             
         }
