@@ -252,7 +252,7 @@ namespace RAID
                         ButtonResult = Guide.EndShowMessageBox(Error.Result);
                         if (ButtonResult != null)
                         {
-                            if (ButtonResult == 1 && ButtonResult != null)
+                            if (ButtonResult == 1)
                             {
                                 Music.Stop(AudioStopOptions.Immediate);
                                 Music = MySoundBank.GetCue("track0");
